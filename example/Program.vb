@@ -9,7 +9,7 @@ Module Program
         Dim Result As Object = CallByName(New optimization.optimization, args(0) & "Optimization", CallType.Method, SettingFolder)
         For Each Field In Result.GetType().GetFields()
             Dim Value As Object = Field.GetValue(Result)
-            If TypeOf Value Is List(Of String) Then Value = String.Join(", ", Value)
+            If TypeOf Value Is List(Of String) Then Value = String.Join(", ", CType(Value, List(Of String)))
             Console.WriteLine(Field.Name & " = " & Value)
         Next
     End Sub
