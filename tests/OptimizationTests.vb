@@ -68,81 +68,65 @@ Public Class OptimizationTests
         MakeFile(LocalRoot & "\Profiles\x.default\Thumbnails\a.png", 512)
     End Sub
 
-    <Fact>
-    Public Sub FirefoxMeasuresTheProfileNamedInProfilesIni()
-        MakeFirefoxProfile(Roaming & "\Mozilla\Firefox", Local & "\Mozilla\Firefox", "cache2")
-        MakeExecutable("firefox.exe")
-        Dim ff As FirefoxClass = New optimization.optimization().FirefoxOptimization(Install)
-        Dim Profile As String = Roaming & "\Mozilla\Firefox\Profiles\x.default"
-        Dim LocalProfile As String = Local & "\Mozilla\Firefox\Profiles\x.default"
+    Private Shared Sub CheckFirefoxResult(ByVal RoamingRoot As String, ByVal LocalRoot As String, ByVal ff As FirefoxClass)
+        Dim Profile As String = RoamingRoot & "\Profiles\x.default"
         Assert.Equal("7.5 KB", ff.ProfileFolderSize)
         Assert.Equal("4.5 KB", ff.LocalProfileFolderSize)
-        Assert.Equal(Roaming & "\Mozilla\Firefox\profiles.ini", ff.DefaultProfile)
+        Assert.Equal(RoamingRoot & "\profiles.ini", ff.DefaultProfile)
         Assert.Equal("Profiles\x.default", ff.DefaultProfileString)
         Assert.Equal(Profile, ff.DefaultProfileFolder)
-        Assert.Equal(Roaming & "\Mozilla\Firefox\Crash Reports", ff.CrashReportsFolder)
+        Assert.Equal(RoamingRoot & "\Crash Reports", ff.CrashReportsFolder)
         Assert.Equal("2 KB", ff.CrashReportsSize)
         Assert.Equal(Profile & "\bookmarkbackups", ff.BookmarkbackupsFolder)
         Assert.Equal("3 KB", ff.BookmarkbackupsSize)
         Assert.Equal(Profile & "\minidumps", ff.MiniDumpsFolder)
         Assert.Equal("1.5 KB", ff.MiniDumpsSize)
-        Assert.Equal(LocalProfile & "\cache2", ff.CacheFolder)
+        Assert.Equal(LocalRoot & "\Profiles\x.default\cache2", ff.CacheFolder)
         Assert.Equal("4 KB", ff.CacheFolderSize)
-        Assert.Equal(LocalProfile & "\Thumbnails", ff.ThumbnailFolder)
+        Assert.Equal(LocalRoot & "\Profiles\x.default\Thumbnails", ff.ThumbnailFolder)
         Assert.Equal("512 bytes", ff.ThumbnailFolderSize)
         Assert.Equal("1.2.3.4", ff.Version)
+    End Sub
+
+    Private Shared Sub CheckPaleMoonResult(ByVal RoamingRoot As String, ByVal LocalRoot As String, ByVal CacheName As String, ByVal ff As PaleMoonClass)
+        Assert.Equal("7.5 KB", ff.ProfileFolderSize)
+        Assert.Equal("4.5 KB", ff.LocalProfileFolderSize)
+        Assert.Equal("Profiles\x.default", ff.DefaultProfileString)
+        Assert.Equal(RoamingRoot & "\Profiles\x.default\bookmarkbackups", ff.BookmarkbackupsFolder)
+        Assert.Equal("3 KB", ff.BookmarkbackupsSize)
+        Assert.Equal(LocalRoot & "\Profiles\x.default\" & CacheName, ff.CacheFolder)
+        Assert.Equal("4 KB", ff.CacheFolderSize)
+        Assert.Equal(LocalRoot & "\Profiles\x.default\Thumbnails", ff.ThumbnailFolder)
+        Assert.Equal("512 bytes", ff.ThumbnailFolderSize)
+        Assert.Equal("1.2.3.4", ff.Version)
+    End Sub
+
+    <Fact>
+    Public Sub FirefoxMeasuresTheProfileNamedInProfilesIni()
+        MakeFirefoxProfile(Roaming & "\Mozilla\Firefox", Local & "\Mozilla\Firefox", "cache2")
+        MakeExecutable("firefox.exe")
+        CheckFirefoxResult(Roaming & "\Mozilla\Firefox", Local & "\Mozilla\Firefox", New optimization.optimization().FirefoxOptimization(Install))
     End Sub
 
     <Fact>
     Public Sub CyberfoxMeasuresTheProfileNamedInProfilesIni()
         MakeFirefoxProfile(Roaming & "\8pecxstudios\Cyberfox", Local & "\8pecxstudios\Cyberfox", "cache2")
         MakeExecutable("Cyberfox.exe")
-        Dim ff As CyberFoxClass = New optimization.optimization().CyberfoxOptimization(Install)
-        Dim Profile As String = Roaming & "\8pecxstudios\Cyberfox\Profiles\x.default"
-        Assert.Equal("7.5 KB", ff.ProfileFolderSize)
-        Assert.Equal("4.5 KB", ff.LocalProfileFolderSize)
-        Assert.Equal(Profile, ff.DefaultProfileFolder)
-        Assert.Equal("2 KB", ff.CrashReportsSize)
-        Assert.Equal("3 KB", ff.BookmarkbackupsSize)
-        Assert.Equal(Profile & "\minidumps", ff.MiniDumpsFolder)
-        Assert.Equal("1.5 KB", ff.MiniDumpsSize)
-        Assert.Equal(Local & "\8pecxstudios\Cyberfox\Profiles\x.default\cache2", ff.CacheFolder)
-        Assert.Equal("4 KB", ff.CacheFolderSize)
-        Assert.Equal("512 bytes", ff.ThumbnailFolderSize)
-        Assert.Equal("1.2.3.4", ff.Version)
+        CheckFirefoxResult(Roaming & "\8pecxstudios\Cyberfox", Local & "\8pecxstudios\Cyberfox", New optimization.optimization().CyberfoxOptimization(Install))
     End Sub
 
     <Fact>
     Public Sub PaleMoonMeasuresTheProfileNamedInProfilesIni()
         MakeFirefoxProfile(Roaming & "\Moonchild Productions\Pale Moon", Local & "\Moonchild Productions\Pale Moon", "cache2")
         MakeExecutable("palemoon.exe")
-        Dim ff As PaleMoonClass = New optimization.optimization().PaleMoonOptimization(Install)
-        Dim LocalProfile As String = Local & "\Moonchild Productions\Pale Moon\Profiles\x.default"
-        Assert.Equal("7.5 KB", ff.ProfileFolderSize)
-        Assert.Equal("4.5 KB", ff.LocalProfileFolderSize)
-        Assert.Equal(Roaming & "\Moonchild Productions\Pale Moon\Profiles\x.default\bookmarkbackups", ff.BookmarkbackupsFolder)
-        Assert.Equal("3 KB", ff.BookmarkbackupsSize)
-        Assert.Equal(LocalProfile & "\cache2", ff.CacheFolder)
-        Assert.Equal("4 KB", ff.CacheFolderSize)
-        Assert.Equal(LocalProfile & "\Thumbnails", ff.ThumbnailFolder)
-        Assert.Equal("512 bytes", ff.ThumbnailFolderSize)
-        Assert.Equal("1.2.3.4", ff.Version)
+        CheckPaleMoonResult(Roaming & "\Moonchild Productions\Pale Moon", Local & "\Moonchild Productions\Pale Moon", "cache2", New optimization.optimization().PaleMoonOptimization(Install))
     End Sub
 
     <Fact>
     Public Sub IceDragonMeasuresTheProfileNamedInProfilesIni()
         MakeFirefoxProfile(Roaming & "\Comodo\IceDragon", Local & "\Comodo\IceDragon", "Cache")
         MakeExecutable("icedragon.exe")
-        Dim ff As IceDragonClass = New optimization.optimization().ComodoIceDragonOptimization(Install)
-        Dim LocalProfile As String = Local & "\Comodo\IceDragon\Profiles\x.default"
-        Assert.Equal("7.5 KB", ff.ProfileFolderSize)
-        Assert.Equal("4.5 KB", ff.LocalProfileFolderSize)
-        Assert.Equal(Roaming & "\Comodo\IceDragon\Profiles\x.default\bookmarkbackups", ff.BookmarkbackupsFolder)
-        Assert.Equal("3 KB", ff.BookmarkbackupsSize)
-        Assert.Equal(LocalProfile & "\Cache", ff.CacheFolder)
-        Assert.Equal("4 KB", ff.CacheFolderSize)
-        Assert.Equal("512 bytes", ff.ThumbnailFolderSize)
-        Assert.Equal("1.2.3.4", ff.Version)
+        CheckPaleMoonResult(Roaming & "\Comodo\IceDragon", Local & "\Comodo\IceDragon", "Cache", New optimization.optimization().ComodoIceDragonOptimization(Install))
     End Sub
 
     <Fact>
