@@ -206,14 +206,14 @@ Public Class optimization
         ' on a missing folder, and Version is then left unset. The fallback search uses
         ' ProgramFiles, not the x86 folder.
         Try
-            Dim ArquivoEncontradoVersao0 As System.Collections.ObjectModel.ReadOnlyCollection(Of String) = Nothing
+            Dim ArquivoEncontradoVersao As System.Collections.ObjectModel.ReadOnlyCollection(Of String) = Nothing
             If My.Computer.FileSystem.FileExists(SettingFolder & "\palemoon.exe") Then
-                ArquivoEncontradoVersao0 = My.Computer.FileSystem.GetFiles(SettingFolder, FileIO.SearchOption.SearchTopLevelOnly, "palemoon.exe")
+                ArquivoEncontradoVersao = My.Computer.FileSystem.GetFiles(SettingFolder, FileIO.SearchOption.SearchTopLevelOnly, "palemoon.exe")
             Else
-                ArquivoEncontradoVersao0 = My.Computer.FileSystem.GetFiles(Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles) & "\Pale Moon", FileIO.SearchOption.SearchTopLevelOnly, "palemoon.exe")
+                ArquivoEncontradoVersao = My.Computer.FileSystem.GetFiles(Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles) & "\Pale Moon", FileIO.SearchOption.SearchTopLevelOnly, "palemoon.exe")
             End If
-            If ArquivoEncontradoVersao0 IsNot Nothing AndAlso ArquivoEncontradoVersao0.Count > 0 Then
-                Dim FileInfoVersao As FileVersionInfo = FileVersionInfo.GetVersionInfo(ArquivoEncontradoVersao0.Item(0))
+            If ArquivoEncontradoVersao IsNot Nothing AndAlso ArquivoEncontradoVersao.Count > 0 Then
+                Dim FileInfoVersao As FileVersionInfo = FileVersionInfo.GetVersionInfo(ArquivoEncontradoVersao.Item(0))
                 ff.Version = FileInfoVersao.FileVersion
             End If
         Catch ex As Exception
@@ -513,14 +513,14 @@ Public Class optimization
         ' The Try leaves Version unset when the install folder is absent, instead of letting
         ' GetFiles throw to the caller.
         Try
-            Dim ArquivoEncontradoVersao0 As System.Collections.ObjectModel.ReadOnlyCollection(Of String) = Nothing
+            Dim ArquivoEncontradoVersao As System.Collections.ObjectModel.ReadOnlyCollection(Of String) = Nothing
             If My.Computer.FileSystem.FileExists(SettingFolder & "\vivaldi.exe") Then
-                ArquivoEncontradoVersao0 = My.Computer.FileSystem.GetFiles(SettingFolder, FileIO.SearchOption.SearchTopLevelOnly, "vivaldi.exe")
+                ArquivoEncontradoVersao = My.Computer.FileSystem.GetFiles(SettingFolder, FileIO.SearchOption.SearchTopLevelOnly, "vivaldi.exe")
             Else
-                ArquivoEncontradoVersao0 = My.Computer.FileSystem.GetFiles(Environment.GetFolderPath(Environment.SpecialFolder.ProgramFilesX86) & "\Vivaldi\Application", FileIO.SearchOption.SearchTopLevelOnly, "vivaldi.exe")
+                ArquivoEncontradoVersao = My.Computer.FileSystem.GetFiles(Environment.GetFolderPath(Environment.SpecialFolder.ProgramFilesX86) & "\Vivaldi\Application", FileIO.SearchOption.SearchTopLevelOnly, "vivaldi.exe")
             End If
-            If ArquivoEncontradoVersao0 IsNot Nothing AndAlso ArquivoEncontradoVersao0.Count > 0 Then
-                Dim FileInfoVersao As FileVersionInfo = FileVersionInfo.GetVersionInfo(ArquivoEncontradoVersao0.Item(0))
+            If ArquivoEncontradoVersao IsNot Nothing AndAlso ArquivoEncontradoVersao.Count > 0 Then
+                Dim FileInfoVersao As FileVersionInfo = FileVersionInfo.GetVersionInfo(ArquivoEncontradoVersao.Item(0))
 
                 ff.Version = FileInfoVersao.FileVersion
             End If
@@ -556,14 +556,14 @@ Public Class optimization
         ff.FolderSize = DirectorySize(ff.MediaCacheFolder, True)
         ff.MediaCacheFolderSize = TamanhoArquivo.roundObjectSize(ff.FolderSize)
         Try
-            Dim ArquivoEncontradoVersao0 As System.Collections.ObjectModel.ReadOnlyCollection(Of String) = Nothing
+            Dim ArquivoEncontradoVersao As System.Collections.ObjectModel.ReadOnlyCollection(Of String) = Nothing
             If My.Computer.FileSystem.FileExists(SettingFolder & "\epic.exe") Then
-                ArquivoEncontradoVersao0 = My.Computer.FileSystem.GetFiles(SettingFolder, FileIO.SearchOption.SearchTopLevelOnly, "epic.exe")
+                ArquivoEncontradoVersao = My.Computer.FileSystem.GetFiles(SettingFolder, FileIO.SearchOption.SearchTopLevelOnly, "epic.exe")
             Else
-                ArquivoEncontradoVersao0 = My.Computer.FileSystem.GetFiles(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) & "\Epic Privacy Browser\Application", FileIO.SearchOption.SearchTopLevelOnly, "epic.exe")
+                ArquivoEncontradoVersao = My.Computer.FileSystem.GetFiles(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) & "\Epic Privacy Browser\Application", FileIO.SearchOption.SearchTopLevelOnly, "epic.exe")
             End If
-            If ArquivoEncontradoVersao0 IsNot Nothing AndAlso ArquivoEncontradoVersao0.Count > 0 Then
-                Dim FileInfoVersao As FileVersionInfo = FileVersionInfo.GetVersionInfo(ArquivoEncontradoVersao0.Item(0))
+            If ArquivoEncontradoVersao IsNot Nothing AndAlso ArquivoEncontradoVersao.Count > 0 Then
+                Dim FileInfoVersao As FileVersionInfo = FileVersionInfo.GetVersionInfo(ArquivoEncontradoVersao.Item(0))
 
                 ff.Version = FileInfoVersao.FileVersion
             End If
