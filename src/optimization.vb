@@ -325,7 +325,7 @@ Public Class optimization
         ' GetDirectories lists the subfolders of Public\, and Last takes the final one as the
         ' folder holding Cache. An empty Public\ makes Last throw, and a missing one makes
         ' GetDirectories throw.
-        ff.CacheFolder = My.Computer.FileSystem.GetDirectories(ff.ProfileFolder & "Public\").Last.ToString() & "\Cache\"
+        ff.CacheFolder = My.Computer.FileSystem.GetDirectories(ff.ProfileFolder & "Public\").Last & "\Cache\"
         ff.FolderSize = DirectorySize(ff.CacheFolder, True)
         ff.CacheFolderSize = TamanhoArquivo.roundObjectSize(ff.FolderSize)
         Dim ArquivoEncontradoVersao As System.Collections.ObjectModel.ReadOnlyCollection(Of String) = Nothing
