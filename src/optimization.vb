@@ -583,7 +583,6 @@ Public Class optimization
     Private Function DirectorySize(ByVal sPath As String, ByVal bRecursive As Boolean) As Long
         Dim lDirSize As Long = 0
         Dim sFolderInfo As New IO.DirectoryInfo(sPath)
-        Dim lDirCount As Integer = 0
         Try
             For Each sFile As IO.FileInfo In sFolderInfo.GetFiles()
                 ' Long keeps totals above 2 GB exact. Length is the file's byte length, not the
@@ -593,7 +592,6 @@ Public Class optimization
             If bRecursive Then
                 For Each sDir As IO.DirectoryInfo In sFolderInfo.GetDirectories()
                     lDirSize += DirectorySize(sDir.FullName, True)
-                    lDirCount += 1
                 Next
             End If
             Return lDirSize
